@@ -336,6 +336,11 @@ Public Class Form1
         regfind4.StartInfo.Arguments = "/s Backup/lmRun.reg"
         regfind4.StartInfo.FileName = "regedit.exe"
         regfind4.Start()
+        ' The imports must be done before the caller changes the same keys.
+        regfind1.WaitForExit()
+        regfind2.WaitForExit()
+        regfind3.WaitForExit()
+        regfind4.WaitForExit()
 
         Dim winstup As String = Environment.GetFolderPath(Environment.SpecialFolder.StartMenu)
         ' Directory.Move needs the destination not to exist, so the empty Startup folder is
@@ -504,6 +509,11 @@ Public Class Form1
             regfind3.StartInfo.Arguments = "/e """ & ExecuteDir & "\Backup\lmRun0.reg"" HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\RunOnce"
             regfind3.StartInfo.FileName = "regedit.exe"
             regfind3.Start()
+            ' The exports must be written before the keys are emptied below.
+            regfind.WaitForExit()
+            regfind1.WaitForExit()
+            regfind2.WaitForExit()
+            regfind3.WaitForExit()
 
             ' Run and RunOnce are emptied by deleting and recreating them, so that only this tool
             ' starts after the reboot. The exports above are what RestoreSettings imports later.

@@ -41,6 +41,14 @@ Public Module Program
         Return form
     End Function
 
+    ''' <summary>
+    ''' Imports the keys and values given, one line each, through the regedit stand-in.
+    ''' </summary>
+    Public Sub Import(ByVal ParamArray lines() As String)
+        File.WriteAllLines(Here("Import.reg"), {"Windows Registry Editor Version 5.00", ""}.Concat(lines))
+        Process.Start(Here("regedit.exe"), "/s Import.reg").WaitForExit()
+    End Sub
+
     Public Sub Press(ByVal form As Form, ByVal name As String)
         Dim found = form.Controls.Find(name, True)
         If found.Length = 0 Then
