@@ -365,8 +365,9 @@ Public Class Form1
         If IO.Directory.Exists("External") = False Then
             IO.Directory.CreateDirectory("External")
         End If
+        ' Directory.CreateDirectory takes the system's separator: Mono's path mapping leaves it out.
         If IO.Directory.Exists("External\" + ApplicationName) = False Then
-            IO.Directory.CreateDirectory("External\" + ApplicationName)
+            IO.Directory.CreateDirectory(("External\" + ApplicationName).Replace("\", IO.Path.DirectorySeparatorChar))
         End If
         Dim List As System.Collections.Generic.List(Of String)
         List = New System.Collections.Generic.List(Of String)
@@ -410,7 +411,7 @@ Public Class Form1
                     Do Until SlashLoc = -1
                         src = strq.Substring(0, SlashLoc)
                         If IO.Directory.Exists("External\" + ApplicationName + "\" + src) = False Then
-                            IO.Directory.CreateDirectory("External\" + ApplicationName + "\" + src)
+                            IO.Directory.CreateDirectory(("External\" + ApplicationName + "\" + src).Replace("\", IO.Path.DirectorySeparatorChar))
                         End If
                         SlashLoc = strq.IndexOf("\", SlashLoc + 1)
                         Debug.Print(SlashLoc)

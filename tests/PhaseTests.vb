@@ -79,6 +79,8 @@ Public Class PhaseTests
         Assert.Empty(Directory.GetFiles(Here("Backup"), "*Capture*.reg"))
         Assert.False(File.Exists(Here("CapApp.ini")))
         Assert.Equal("Current Phase 7/7:", form.Controls("LabelPhase").Text)
+        Press(form, "Button12")
+        Assert.True(form.IsDisposed)
     End Sub
 
     <Fact>

@@ -5,7 +5,7 @@ set -e
 cd "$(dirname "$0")"
 if [ -z "$DISPLAY" ]; then
     dotnet build Tests.vbproj -nologo -v q
-    exec xvfb-run -a sh "$0"
+    exec xvfb-run -a sh run.sh
 fi
 cd bin/Debug/net48
 passed=0
