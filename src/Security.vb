@@ -4,7 +4,7 @@
 ''' </summary>
 Public Module Security
     Public Loaded As Boolean = False
-    Public Const MaxRuns As Integer = 50
+    Private Const MaxRuns As Integer = 50
     Private Const RegFile As String = "Register.ini"
 
     ''' <summary>

@@ -22,13 +22,6 @@ Public Class CaptureTests
         Next
     End Sub
 
-    Private Shared Function StartAt(ByVal phase As String) As Form1
-        File.WriteAllLines(Here("CapApp.ini"), {"Notepad", phase})
-        Dim form As Form1 = Nothing
-        Answer(Sub() form = Start(), "OK")
-        Return form
-    End Function
-
     <Fact>
     Public Sub Phase3RecordsWhatIsDatedInTheCaptureYear()
         Clean()

@@ -48,9 +48,7 @@ Public Class PhaseTests
     Public Sub AdvancedRegistryScanIsKeptInThePhaseCode()
         For Each phases In {({"2", "3"}), ({"2", "31"}), ({"22", "312"})}
             Clean()
-            File.WriteAllLines(Here("CapApp.ini"), {"Notepad", phases(0)})
-            Dim form As Form1 = Nothing
-            Answer(Sub() form = Start(), "OK")
+            Dim form = StartAt(phases(0))
             CType(form.Controls("CheckBox1"), CheckBox).Checked = phases(1) <> "3"
             Answer(Sub() form.ContinuePhase2(), "OK")
             Assert.Equal({"Notepad", phases(1)}, File.ReadAllLines(Here("CapApp.ini")))
@@ -69,9 +67,7 @@ Public Class PhaseTests
         File.WriteAllLines(Here("Backup/PostCapture.reg"), header.Concat(kept).Concat(added))
         File.WriteAllLines(Here("Backup/PreCapture2.reg"), header.Concat({changed(0), changed(1), """Version""=""1""", ""}))
         File.WriteAllLines(Here("Backup/PostCapture2.reg"), header.Concat(changed))
-        File.WriteAllLines(Here("CapApp.ini"), {"Notepad", "6"})
-        Dim form As Form1 = Nothing
-        Answer(Sub() form = Start(), "OK")
+        Dim form = StartAt("6")
         Dim texts = Answer(Sub() Press(form, "Button1"), "OK")
         Assert.Equal("Registry Analyzation Complete, Program Successfully Captured!", texts.Single())
         Assert.Equal(header.Take(1).Concat({""}).Concat(added).Concat({""}).Concat(changed), File.ReadAllLines(Here("External/Notepad.reg")))
@@ -90,9 +86,7 @@ Public Class PhaseTests
         File.WriteAllLines(Here("Backup/cuRun.reg"), {"Windows Registry Editor Version 5.00", "", "[HKEY_CURRENT_USER\" & RunKey & "]", """Tool""=""tool.exe""", ""})
         File.WriteAllLines(Here("Backup/lmRun.reg"), {"Windows Registry Editor Version 5.00", "", "[HKEY_LOCAL_MACHINE\" & RunKey & "]", """Agent""=""agent.exe""", ""})
         Import("[HKEY_CURRENT_USER\" & RunKey & "]", "[HKEY_LOCAL_MACHINE\" & RunKey & "]", """Capture Application""=""CaptureApplication.exe""")
-        File.WriteAllLines(Here("CapApp.ini"), {"Notepad", "2"})
-        Dim form As Form1 = Nothing
-        Answer(Sub() form = Start(), "OK")
+        Dim form = StartAt("2")
         Dim texts = Answer(Sub() Press(form, "Button12"), "No")
         Assert.Equal("Do you want cancel installing this application altogether and restore your settings?", texts.Single())
         Assert.True(File.Exists(Here("CapApp.ini")))

@@ -49,6 +49,16 @@ Public Module Program
         Process.Start(Here("regedit.exe"), "/s Import.reg").WaitForExit()
     End Sub
 
+    ''' <summary>
+    ''' A later start, resuming the capture "Notepad" at phase, answering the notice.
+    ''' </summary>
+    Public Function StartAt(ByVal phase As String) As Form1
+        File.WriteAllLines(Here("CapApp.ini"), {"Notepad", phase})
+        Dim form As Form1 = Nothing
+        Answer(Sub() form = Start(), "OK")
+        Return form
+    End Function
+
     Public Sub Press(ByVal form As Form, ByVal name As String)
         Dim found = form.Controls.Find(name, True)
         If found.Length = 0 Then

@@ -14,9 +14,7 @@ Public Class StartTests
     Public Sub LaterStartResumesThePhaseWithItsOptions()
         For Each phase In {22, 31, 32, 312}
             Clean()
-            File.WriteAllLines(Here("CapApp.ini"), {"Notepad", phase.ToString()})
-            Dim form As Form1 = Nothing
-            Answer(Sub() form = Start(), "OK")
+            Dim form = StartAt(phase.ToString())
             Assert.Equal("Notepad", form.ApplicationName)
             Assert.Equal(phase, form.CurrentPhase)
             Assert.Equal(phase <> 31, form.SkipBackup)
