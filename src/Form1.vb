@@ -343,10 +343,10 @@ Public Class Form1
         regfind4.WaitForExit()
 
         Dim winstup As String = Environment.GetFolderPath(Environment.SpecialFolder.StartMenu)
-        ' Directory.Move needs the destination not to exist, so the empty Startup folder is
-        ' removed before the backup is moved back. Errors are ignored by On Error Resume Next.
+        ' The Startup folder is removed if still empty. Otherwise the backup is merged into it,
+        ' keeping what the install added. Errors are ignored by On Error Resume Next.
         IO.Directory.Delete(winstup & "\Programs\Startup")
-        IO.Directory.Move(ExecuteDir + "\Backup\Startup", winstup & "\Programs\Startup")
+        My.Computer.FileSystem.MoveDirectory(ExecuteDir + "\Backup\Startup", winstup & "\Programs\Startup", True)
 
         Dim allstart As String = Environment.GetFolderPath(Environment.SpecialFolder.StartMenu)
         ' Builds the shared Startup path the same way Phase1 did, so the backup returns to the
@@ -355,7 +355,7 @@ Public Class Form1
         Dim LastSlash = allstart.LastIndexOf("\")
         allstart = allstart.Substring(0, LastSlash) & "\All Users\Start Menu\Programs\Startup"
         IO.Directory.Delete(allstart)
-        IO.Directory.Move(ExecuteDir + "\Backup\StartupAll", allstart)
+        My.Computer.FileSystem.MoveDirectory(ExecuteDir + "\Backup\StartupAll", allstart, True)
 
     End Sub
 
@@ -384,15 +384,15 @@ Public Class Form1
             Dim src = List(i)
             ' Skips entries the system and this tool write during the capture window, and the
             ' empty first line.
-            If src.Substring(0, 19) = "C:\WINDOWS\Prefetch" Then
+            If src.StartsWith("C:\WINDOWS\Prefetch") Then
 
-            ElseIf src.Substring(src.Length - 14, 14) = "PreCapture.reg" Then
+            ElseIf src.EndsWith("PreCapture.reg") Then
 
-            ElseIf src.Substring(src.Length - 15, 15) = "PreCapture2.reg" Then
+            ElseIf src.EndsWith("PreCapture2.reg") Then
 
-            ElseIf src.Substring(src.Length - 10, 10) = "CapApp.ini" Then
+            ElseIf src.EndsWith("CapApp.ini") Then
 
-            ElseIf src = Application.ExecutablePath & "\Backup\" Then
+            ElseIf src = ExecuteDir & "\Backup\" Then
 
             ElseIf src = "" Then
 
@@ -870,9 +870,10 @@ Public Class Form1
     Private Sub OperationCancel_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OperationCancel.Tick
         OperationCancel.Enabled = False
         If MsgBox("Do you want cancel installing this application altogether and restore your settings?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-            ' Before phase 4 the startup settings are still emptied, so they are restored. From
-            ' phase 4 on, Phase3 has already restored them.
-            If CurrentPhase < 4 Then
+            ' Before phase 4 (codes 1 to 3 and 31) the startup settings are still emptied, so they
+            ' are restored. Codes 22, 32 and 312 skipped the backup, and from phase 4 on, Phase3
+            ' has already restored them.
+            If CurrentPhase < 4 Or CurrentPhase = 31 Then
                 RestoreSettings()
             End If
             ClearSettings()
@@ -910,6 +911,7 @@ Public Class Form1
         file.WriteLine("Windows Registry Editor Version 5.00")
         While i < List2.Count
             If Cancel = True Then
+                file.Close()
                 OperationCancel.Enabled = True
                 Exit Sub
             End If
@@ -960,6 +962,7 @@ Public Class Form1
 
         While i < List2.Count
             If Cancel = True Then
+                file.Close()
                 OperationCancel.Enabled = True
                 Exit Sub
             End If
@@ -1043,12 +1046,12 @@ Public Class Form1
 
     ''' <summary>
     ''' Runs every 1000 ms while regedit writes the HKLM export. The export counts as finished once
-    ''' its size is unchanged between two ticks. Only PrePathLM is watched.
+    ''' it exists, is not empty and keeps its size between two ticks. Only PrePathLM is watched.
     ''' </summary>
     Private Sub BackComplete_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BackComplete.Tick
         Dim BackupFile As New FileInfo(BackupPath)
-        Dim size = BackupFile.Length
-        If size = BackupSize Then
+        Dim size = If(BackupFile.Exists, BackupFile.Length, 0)
+        If size = BackupSize And size > 0 Then
             BackComplete.Enabled = False
             BackingUp = False
             ContinuePhase2()

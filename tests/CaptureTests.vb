@@ -64,12 +64,13 @@ Public Class CaptureTests
     <Fact>
     Public Sub Phase4CopiesTheCapturedFilesWithTheirFolders()
         Clean()
-        Install(2020, "Program Files/Editor/bin/editor.exe", "Program Files/Editor/readme.txt")
-        File.WriteAllLines(Here("CapturedFiles.txt"), Captured)
+        Install(2020, "Program Files/Editor/bin/editor.exe", "Program Files/Editor/readme.txt", "Go/go.exe")
+        File.WriteAllLines(Here("CapturedFiles.txt"), Captured.Concat({"C:\Go\go.exe"}))
         Dim form = StartAt("4")
         Answer(Sub() Press(form, "Button1"), "OK")
         Assert.Equal("Program Files/Editor/bin/editor.exe", File.ReadAllText(Here("External/Notepad/Program Files/Editor/bin/editor.exe")))
         Assert.Equal("Program Files/Editor/readme.txt", File.ReadAllText(Here("External/Notepad/Program Files/Editor/readme.txt")))
+        Assert.Equal("Go/go.exe", File.ReadAllText(Here("External/Notepad/Go/go.exe")))
         Assert.Equal({"Notepad", "5"}, File.ReadAllLines(Here("CapApp.ini")))
     End Sub
 

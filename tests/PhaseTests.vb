@@ -68,6 +68,9 @@ Public Class PhaseTests
         File.WriteAllLines(Here("Backup/PreCapture2.reg"), header.Concat({changed(0), changed(1), """Version""=""1""", ""}))
         File.WriteAllLines(Here("Backup/PostCapture2.reg"), header.Concat(changed))
         Dim form = StartAt("6")
+        ' An abort answered Yes sets Cancel. Kept at the cancel prompt, phase 6 can run again.
+        form.Cancel = True
+        Answer(Sub() Press(form, "Button1"), "No")
         Dim texts = Answer(Sub() Press(form, "Button1"), "OK")
         Assert.Equal("Registry Analyzation Complete, Program Successfully Captured!", texts.Single())
         Assert.Equal(header.Take(1).Concat({""}).Concat(added).Concat({""}).Concat(changed), File.ReadAllLines(Here("External/Notepad.reg")))
@@ -82,7 +85,12 @@ Public Class PhaseTests
     <Fact>
     Public Sub CancelBeforePhase4RestoresTheBackupsAndClearsTheSettings()
         Clean()
-        Directory.CreateDirectory(Here("Backup"))
+        ' Mono has no Start Menu folder, so the Startup folder is \Programs\Startup at the root.
+        If Directory.Exists("/Programs/Startup") Then Directory.Delete("/Programs/Startup", True)
+        Directory.CreateDirectory("/Programs/Startup")
+        File.WriteAllText("/Programs/Startup/Installed.lnk", "")
+        Directory.CreateDirectory(Here("Backup/Startup"))
+        File.WriteAllText(Here("Backup/Startup/User.lnk"), "")
         File.WriteAllLines(Here("Backup/cuRun.reg"), {"Windows Registry Editor Version 5.00", "", "[HKEY_CURRENT_USER\" & RunKey & "]", """Tool""=""tool.exe""", ""})
         File.WriteAllLines(Here("Backup/lmRun.reg"), {"Windows Registry Editor Version 5.00", "", "[HKEY_LOCAL_MACHINE\" & RunKey & "]", """Agent""=""agent.exe""", ""})
         Import("[HKEY_CURRENT_USER\" & RunKey & "]", "[HKEY_LOCAL_MACHINE\" & RunKey & "]", """Capture Application""=""CaptureApplication.exe""")
@@ -95,5 +103,16 @@ Public Class PhaseTests
         Assert.Equal({"Agent"}, Registry.LocalMachine.OpenSubKey(RunKey).GetValueNames())
         Assert.False(File.Exists(Here("CapApp.ini")))
         Assert.Equal("2021", File.ReadAllText(Here("Counter.ini")).Trim())
+        Assert.Equal({"Installed.lnk", "User.lnk"}, Directory.GetFiles("/Programs/Startup").Select(AddressOf Path.GetFileName).OrderBy(Function(name) name))
+    End Sub
+
+    <Fact>
+    Public Sub CancelAtPhase3WithTheAdvancedScanRestoresTheBackupsToo()
+        Clean()
+        Directory.CreateDirectory(Here("Backup/Startup"))
+        File.WriteAllText(Here("Backup/Startup/Advanced.lnk"), "")
+        Dim form = StartAt("31")
+        Answer(Sub() Press(form, "Button12"), "Yes")
+        Assert.True(File.Exists("/Programs/Startup/Advanced.lnk"))
     End Sub
 End Class
