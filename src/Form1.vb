@@ -459,7 +459,7 @@ Public Class Form1
             While i < List.Count
                 ' The extension test compares the last three characters and is case-sensitive.
                 If List(i) <> "" AndAlso List(i).Substring(List(i).Length - 3, 3) = "lnk" Then
-                    ActiveEXE.Items.Add(GetTargetPath((List(i))))
+                    ActiveEXE.Items.Add(GetTargetPath(List(i)))
                 End If
                 i = i + 1
             End While
@@ -593,7 +593,7 @@ Public Class Form1
             ' A file is captured when any of its three timestamps falls in Yearnum, the year the
             ' clock was set to in Phase2.
             If oFiles(intFilesIndx).LastAccessTime.Year = Yearnum Or oFiles(intFilesIndx).CreationTime.Year = Yearnum Or oFiles(intFilesIndx).LastWriteTime.Year = Yearnum Then
-                InsertArrayElement(AssocFiles, AssocFiles.Length, strPath & oFiles(intFilesIndx).Name.ToString)
+                InsertArrayElement(AssocFiles, AssocFiles.Length, strPath & oFiles(intFilesIndx).Name)
             End If
             CurFile = CurFile + 1
             GetFilePercent(CurFile)
@@ -614,7 +614,7 @@ Public Class Form1
             If oDirs(intDirIndx).LastAccessTime.Year = Yearnum Or oDirs(intDirIndx).CreationTime.Year = Yearnum Or oDirs(intDirIndx).LastWriteTime.Year = Yearnum Then
                 ' Directory entries end in "\", so Phase4 can create them without trying to copy
                 ' them.
-                InsertArrayElement(AssocFiles, AssocFiles.Length, strPath & oDirs(intDirIndx).Name.ToString & "\")
+                InsertArrayElement(AssocFiles, AssocFiles.Length, strPath & oDirs(intDirIndx).Name & "\")
 
             End If
             Dim lastchr = strPath.Substring(strPath.Length - 1, 1)
@@ -645,7 +645,7 @@ Public Class Form1
             If oFiles(intFilesIndx).LastAccessTime.Year = Yearnum Or oFiles(intFilesIndx).CreationTime.Year = Yearnum Or oFiles(intFilesIndx).LastWriteTime.Year = Yearnum Then
                 ' The path is rebuilt from the parent path plus the directory name. strpath must
                 ' therefore never end in "\".
-                InsertArrayElement(AssocFiles, AssocFiles.Length, strpath & "\" & oDir.Name & "\" & oFiles(intFilesIndx).Name.ToString)
+                InsertArrayElement(AssocFiles, AssocFiles.Length, strpath & "\" & oDir.Name & "\" & oFiles(intFilesIndx).Name)
             End If
             CurFile = CurFile + 1
             GetFilePercent(CurFile)
@@ -657,7 +657,7 @@ Public Class Form1
         Dim intDirIndx As Integer
         For intDirIndx = 0 To oDirs.Length - 1
             If oDirs(intDirIndx).LastAccessTime.Year = Yearnum Or oDirs(intDirIndx).CreationTime.Year = Yearnum Or oDirs(intDirIndx).LastWriteTime.Year = Yearnum Then
-                InsertArrayElement(AssocFiles, AssocFiles.Length, strpath & "\" & oDir.Name & "\" & oDirs(intDirIndx).Name.ToString & "\")
+                InsertArrayElement(AssocFiles, AssocFiles.Length, strpath & "\" & oDir.Name & "\" & oDirs(intDirIndx).Name & "\")
 
             End If
             Recursive(oDirs(intDirIndx), intLevel + 1, strpath & "\" & oDir.Name)
